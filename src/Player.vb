@@ -30,6 +30,42 @@ Public Class pitching
 End Class
 
 <Serializable()>
+Public Class seasonbatting
+
+    Public Property ab() As String
+    Public Property runs() As String
+    Public Property hits() As String
+    Public Property hr() As String
+    Public Property rbi() As String
+    Public Property bb() As String
+    Public Property so() As String
+    Public Property sf() As String
+    Public Property sb() As String
+    Public Property dp() As String
+    Public Property obp() As String
+    Public Property slg() As String
+    Public Property avg() As String
+
+End Class
+
+<Serializable()>
+Public Class gamebatting
+
+    Public Property ab() As String
+    Public Property hits() As String
+    Public Property hr() As String
+
+End Class
+
+''' <summary>
+''' No feed fills this yet; it is kept so each player carries all four stat sections.
+''' </summary>
+<Serializable()>
+Public Class gamepitching
+
+End Class
+
+<Serializable()>
 Public Class player
     Public Property playerid() As String
     Public Property position() As String

@@ -15,4 +15,9 @@ Public Class clsSettings
     Public Property SoftballGame As Boolean = False
     Public Property WriteDebugJSONSamples As Boolean = False
 
+    ''' <summary>
+    ''' Every request is built on this address; softball swaps "scorebook" for "scorebook-softball".
+    ''' </summary>
+    Public Property APIBaseURL As String = "https://scorebook.northwoodsleague.com/api"
+
 End Class

@@ -40,7 +40,7 @@ Public Class diaFindGames
     Private Sub btnGetSeasons_Click(sender As Object, e As EventArgs) Handles btnGetSeasons.Click
         lstSeasonIDs.Items.Clear()
         Dim sJSON As String = ""
-        Dim sURL As String = "https://scorebook.northwoodsleague.com/api/seasons"
+        Dim sURL As String = frmMain.mySettings.APIBaseURL & "/seasons"
         ' The softball scorebook uses the same paths on a host with "-softball" added. The flag is
         ' only ever set to True here, never back to False.
         If rbtnSoftball.Checked Then
@@ -113,7 +113,7 @@ Public Class diaFindGames
         lstTeamIDs.Items.Clear()
         ' Without a season there is nothing to request, so the list is just left cleared.
         If Not String.IsNullOrEmpty(_SelectedSeasonID) Then
-            Dim sURL As String = "https://scorebook.northwoodsleague.com/api/teams/[SID]"
+            Dim sURL As String = frmMain.mySettings.APIBaseURL & "/teams/[SID]"
             sURL = sURL.Replace("[SID]", _SelectedSeasonID)
             If rbtnSoftball.Checked Then
                 sURL = sURL.Replace("scorebook", "scorebook-softball")
@@ -205,7 +205,7 @@ Public Class diaFindGames
         ' Cleared together with the list so old games can't line up with new rows.
         AvailableGames.Clear()
         If Not String.IsNullOrEmpty(_SelectedSeasonID) AndAlso Not String.IsNullOrEmpty(_SelectedHomeID) Then
-            Dim sURL As String = "https://scorebook.northwoodsleague.com/api/schedule/[HID]/[SID]"
+            Dim sURL As String = frmMain.mySettings.APIBaseURL & "/schedule/[HID]/[SID]"
             sURL = sURL.Replace("[HID]", _SelectedHomeID)
             sURL = sURL.Replace("[SID]", _SelectedSeasonID)
             If rbtnSoftball.Checked Then

@@ -120,7 +120,7 @@ Public Class frmMain
             Me.Text = "Starts in [" & iAutoStartCountDown.ToString & "] Seconds"
         ElseIf iAutoStartCountDown <= 0 Then
             tmrAutoStart.Enabled = False
-            Me.Text = "Scorebook Fetch"
+            Me.Text = "Scorebook API Fetch"
             tmrFetch.Enabled = True
         End If
     End Sub
@@ -625,9 +625,11 @@ Public Class frmMain
                                         rPlayer.seasonpitching.er = player.SelectToken("ER").ToString.Trim(sTrimChars)
                                         rPlayer.seasonpitching.hits = (player.SelectToken("H").ToString.Trim(sTrimChars))
                                         rPlayer.seasonpitching.bb = (player.SelectToken("BB").ToString.Trim(sTrimChars))
+                                        rPlayer.seasonpitching.so = (player.SelectToken("K").ToString.Trim(sTrimChars))
                                         rPlayer.seasonpitching.bf = (player.SelectToken("BF").ToString.Trim(sTrimChars))
                                         rPlayer.seasonpitching.games = (player.SelectToken("G").ToString.Trim(sTrimChars))
                                         rPlayer.seasonpitching.gs = (player.SelectToken("GS").ToString.Trim(sTrimChars))
+                                        rPlayer.seasonpitching.cg = (player.SelectToken("CG").ToString.Trim(sTrimChars))
                                         rPlayer.seasonpitching.sho = (player.SelectToken("SHO").ToString.Trim(sTrimChars))
                                         rPlayer.seasonpitching.sv = (player.SelectToken("SV").ToString.Trim(sTrimChars))
                                         rPlayer.seasonpitching.era = (player.SelectToken("ERA").ToString.Trim(sTrimChars))
@@ -1552,7 +1554,7 @@ Public Class frmMain
 
     Private Async Function RequestHomeTeamRoster() As Task
         AddLogMessage("Requesting Home Roster...")
-        Dim sURL As String = "https://scorebook.northwoodsleague.com/api/team/[TEAMLINKID]/roster/[SEASONID]?token=YOUR_API_TOKEN"
+        Dim sURL As String = mySettings.APIBaseURL & "/team/[TEAMLINKID]/roster/[SEASONID]?token=YOUR_API_TOKEN"
         sURL = sURL.Replace("[TEAMLINKID]", _game.hometeam.teamlinkid)
         sURL = sURL.Replace("[SEASONID]", _game.seasonID)
         If mySettings.SoftballGame Then
@@ -1586,7 +1588,7 @@ Public Class frmMain
 
     Private Async Function RequestAwayTeamRoster() As Task
         AddLogMessage("Requesting Away Roster...")
-        Dim sURL As String = "https://scorebook.northwoodsleague.com/api/team/[TEAMLINKID]/roster/[SEASONID]?token=YOUR_API_TOKEN"
+        Dim sURL As String = mySettings.APIBaseURL & "/team/[TEAMLINKID]/roster/[SEASONID]?token=YOUR_API_TOKEN"
         sURL = sURL.Replace("[TEAMLINKID]", _game.awayteam.teamlinkid)
         sURL = sURL.Replace("[SEASONID]", _game.seasonID)
         If mySettings.SoftballGame Then
@@ -1616,7 +1618,7 @@ Public Class frmMain
 
     Private Async Function RequestHomeTeamSeasonStats() As Task
         AddLogMessage("Requesting Home Season Stats...")
-        Dim sURL As String = "https://scorebook.northwoodsleague.com/api/statistics/all/[SEASONID]/team/[TEAMLINKID]?token=YOUR_API_TOKEN"
+        Dim sURL As String = mySettings.APIBaseURL & "/statistics/all/[SEASONID]/team/[TEAMLINKID]?token=YOUR_API_TOKEN"
         sURL = sURL.Replace("[TEAMLINKID]", _game.hometeam.teamlinkid)
         sURL = sURL.Replace("[SEASONID]", _game.seasonID)
         If mySettings.SoftballGame Then
@@ -1639,7 +1641,7 @@ Public Class frmMain
 
     Private Async Function RequestAwayTeamSeasonStats() As Task
         AddLogMessage("Requesting Away Season Stats...")
-        Dim sURL As String = "https://scorebook.northwoodsleague.com/api/statistics/all/[SEASONID]/team/[TEAMLINKID]?token=YOUR_API_TOKEN"
+        Dim sURL As String = mySettings.APIBaseURL & "/statistics/all/[SEASONID]/team/[TEAMLINKID]?token=YOUR_API_TOKEN"
         sURL = sURL.Replace("[TEAMLINKID]", _game.awayteam.teamlinkid)
         sURL = sURL.Replace("[SEASONID]", _game.seasonID)
         If mySettings.SoftballGame Then
@@ -1663,7 +1665,7 @@ Public Class frmMain
 
     Private Async Function RequestProbableLineUps() As Task
         AddLogMessage("Requesting Probable LineUps...")
-        Dim sURL As String = "https://scorebook.northwoodsleague.com/api/game/[GAMEID]?token=YOUR_API_TOKEN"
+        Dim sURL As String = mySettings.APIBaseURL & "/game/[GAMEID]?token=YOUR_API_TOKEN"
         sURL = sURL.Replace("[GAMEID]", _game.gameID)
         If mySettings.SoftballGame Then
             sURL = sURL.Replace("scorebook", "scorebook-softball")
@@ -1693,7 +1695,7 @@ Public Class frmMain
 
     Private Async Function RequestGameStatus() As Task
         AddLogMessage("Requesting Game Status...")
-        Dim sURL As String = "https://scorebook.northwoodsleague.com/api/game/[GAMEID]?token=YOUR_API_TOKEN"
+        Dim sURL As String = mySettings.APIBaseURL & "/game/[GAMEID]?token=YOUR_API_TOKEN"
         sURL = sURL.Replace("[GAMEID]", _game.gameID)
         If mySettings.SoftballGame Then
             sURL = sURL.Replace("scorebook", "scorebook-softball")
@@ -1712,7 +1714,7 @@ Public Class frmMain
 
     Private Async Function RequestCurrentGame() As Task
         AddLogMessage("Requesting Current Game...")
-        Dim sURL As String = "https://scorebook.northwoodsleague.com/api/game/[ABV]/currentgame?token=YOUR_API_TOKEN"
+        Dim sURL As String = mySettings.APIBaseURL & "/game/[ABV]/currentgame?token=YOUR_API_TOKEN"
         ' Runs before [ABV] is filled in, so only the template's host text is changed.
         If mySettings.SoftballGame Then
             sURL = sURL.Replace("scorebook", "scorebook-softball")
