@@ -41,11 +41,11 @@ Public Class diaFindGames
         lstSeasonIDs.Items.Clear()
         Dim sJSON As String = ""
         Dim sURL As String = frmMain.mySettings.APIBaseURL & "/seasons"
-        ' The softball scorebook uses the same paths on a host with "-softball" added. The flag is
-        ' only ever set to True here, never back to False.
+        ' The softball scorebook uses the same paths on a host with "-softball" added. The flag
+        ' follows the sport of the latest request.
+        _SelectedSportSoftball = rbtnSoftball.Checked
         If rbtnSoftball.Checked Then
             sURL = sURL.Replace("scorebook", "scorebook-softball")
-            _SelectedSportSoftball = True
         End If
         ' A failed request or an empty body leaves the list empty.
         If SendHTTPWebRequest(sURL, sJSON) AndAlso Not String.IsNullOrEmpty(sJSON) Then
@@ -73,8 +73,8 @@ Public Class diaFindGames
                 Dim game_location As JObject = JObject.Parse(jtSeasons(nCount).ToString)
                 Dim Season_name As String = game_location.SelectToken("fullname")
                 Dim Season_id As String = game_location.SelectToken("id")
-                ' Seasons with a blank name or ID are skipped.
-                If Season_name.Trim <> "" And Season_id.Trim <> "" Then
+                ' Seasons with a missing or blank name or ID are skipped.
+                If Trim(Season_name) <> "" And Trim(Season_id) <> "" Then
                     sList.Add(Season_name & "   ID:[" & Season_id & "]")
                 End If
             Next
@@ -115,9 +115,9 @@ Public Class diaFindGames
         If Not String.IsNullOrEmpty(_SelectedSeasonID) Then
             Dim sURL As String = frmMain.mySettings.APIBaseURL & "/teams/[SID]"
             sURL = sURL.Replace("[SID]", _SelectedSeasonID)
+            _SelectedSportSoftball = rbtnSoftball.Checked
             If rbtnSoftball.Checked Then
                 sURL = sURL.Replace("scorebook", "scorebook-softball")
-                _SelectedSportSoftball = True
             End If
 
             Dim sJSON As String = ""
@@ -208,9 +208,9 @@ Public Class diaFindGames
             Dim sURL As String = frmMain.mySettings.APIBaseURL & "/schedule/[HID]/[SID]"
             sURL = sURL.Replace("[HID]", _SelectedHomeID)
             sURL = sURL.Replace("[SID]", _SelectedSeasonID)
+            _SelectedSportSoftball = rbtnSoftball.Checked
             If rbtnSoftball.Checked Then
                 sURL = sURL.Replace("scorebook", "scorebook-softball")
-                _SelectedSportSoftball = True
             End If
 
             Dim sJSON As String = ""
@@ -248,7 +248,7 @@ Public Class diaFindGames
                 Dim game_date As String = game_location.SelectToken("date")
                 Dim game_time As String = game_location.SelectToken("time")
                 Dim game_id As String = game_location.SelectToken("id")
-                If game_vteam_name.Trim <> "" And game_hteam_name.Trim <> "" And game_id.Trim <> "" And game_date.Trim <> "" And game_time.Trim <> "" Then
+                If Trim(game_vteam_name) <> "" And Trim(game_hteam_name) <> "" And Trim(game_id) <> "" And Trim(game_date) <> "" And Trim(game_time) <> "" Then
                     Dim oGame As New game
                     oGame.gameID = game_id
                     With oGame

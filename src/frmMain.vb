@@ -153,7 +153,7 @@ Public Class frmMain
     ''' </summary>
     Public Function ReadGlobProgramSettings() As Boolean
         Dim myDeserializedSettings As New clsSettings
-        Dim reader As System.IO.StreamReader
+        Dim reader As System.IO.StreamReader = Nothing
         Dim bHasError As Boolean = False
 
         If File.Exists(sSettingPath) Then
@@ -168,6 +168,7 @@ Public Class frmMain
                 reader.Close()
                 reader.Dispose()
             Catch ex As Exception
+                reader?.Close()
                 If ex.Message IsNot Nothing Then
                     AddLogMessage("Error Deserializing Settings: " & ex.Message.ToString, True)
                 Else

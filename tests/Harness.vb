@@ -74,7 +74,9 @@ Public NotInheritable Class RunningApp
                            exited.Set()
                        End Try
                    End Sub)
-        Main = WaitFor(Function() Application.OpenForms.OfType(Of frmMain).FirstOrDefault(Function(f) f.IsHandleCreated AndAlso Not f.IsDisposed))
+        ' Mono gives a form its handle before Load and names the form's thread only after Load, and
+        ' until then Invoke runs on the calling thread.
+        Main = WaitFor(Function() Application.OpenForms.OfType(Of frmMain).FirstOrDefault(Function(f) f.IsHandleCreated AndAlso f.InvokeRequired AndAlso Not f.IsDisposed))
         ui = Run(Function() SynchronizationContext.Current)
     End Sub
 
@@ -112,6 +114,8 @@ Public NotInheritable Class RunningApp
     Public Sub Answer(ByVal sButton As String)
         Dim box As Form = WaitForWindow(Of Form)(Function(f) f.GetType().Name = "MessageBoxForm")
         Run(Sub() box.Controls.OfType(Of Button).First(Function(b) b.Text = sButton).PerformClick())
+        ' Until the box is hidden, its own loop may still run what the test sends next.
+        WaitFor(Function() Run(Function() Not box.Visible))
     End Sub
 
     ''' <summary>

@@ -36,7 +36,14 @@ Public Class ScorebookApiTests
     Public Sub FindGamesListsSeasonsTeamsAndGamesAndHandsTheChosenGameToTheMainWindow()
         Using app As New RunningApp(New clsSettings With {.APIBaseURL = api.BaseURL})
             Dim dialog As diaFindGames = app.OpenFindGames()
-            app.Run(Sub() dialog.btnGetSeasons.PerformClick())
+            ' Softball is looked at first, then baseball is chosen; the season with no name and
+            ' game 903 with no time are passed over.
+            app.Run(Sub()
+                        dialog.rbtnSoftball.Checked = True
+                        dialog.btnGetSeasons.PerformClick()
+                        dialog.rbtnBaseball.Checked = True
+                        dialog.btnGetSeasons.PerformClick()
+                    End Sub)
             Assert.Equal({"2025 Summer Season   ID:[2025]", "2026 Summer Season   ID:[2026]"}, Items(app, dialog.lstSeasonIDs))
             app.Run(Sub()
                         dialog.lstSeasonIDs.SelectedIndex = 1
@@ -56,6 +63,7 @@ Public Class ScorebookApiTests
             app.Run(Sub() dialog.OK_Button.PerformClick())
             app.Answer("No")
             Assert.False(app.Run(Function() app.Main.tmrFetch.Enabled))
+            Assert.False(app.SavedSettings().SoftballGame)
         End Using
     End Sub
 
