@@ -969,7 +969,7 @@ Public Class frmMain
             Try
                 sSelect = json.SelectToken(sJsonTeamPath).ToString.Trim(sTrimChars)
                 If Not String.IsNullOrEmpty(sSelect.Trim) Then
-                    UpdateHomeProbableLineUp("home", sSelect, ibatter + 1)
+                    UpdateProbableLineUp("home", sSelect, ibatter + 1)
                 End If
             Catch ex As Exception
 
@@ -1041,8 +1041,7 @@ Public Class frmMain
             Try
                 sSelect = json.SelectToken(sJsonTeamPath).ToString.Trim(sTrimChars)
                 If Not String.IsNullOrEmpty(sSelect.Trim) Then
-                    ' The team is chosen by the "away" argument, not by the method name.
-                    UpdateHomeProbableLineUp("away", sSelect, ibatter + 1)
+                    UpdateProbableLineUp("away", sSelect, ibatter + 1)
                 End If
             Catch ex As Exception
 
@@ -1112,7 +1111,7 @@ Public Class frmMain
     ''' without a log line. sBatOrder arrives as an integer and is converted to text, e.g. 3 becomes
     ''' "3".
     ''' </summary>
-    Private Sub UpdateHomeProbableLineUp(ByVal sTeam As String, ByVal sPlayerID As String, ByVal sBatOrder As String)
+    Private Sub UpdateProbableLineUp(ByVal sTeam As String, ByVal sPlayerID As String, ByVal sBatOrder As String)
         If Not (String.IsNullOrEmpty(sPlayerID) Or String.IsNullOrEmpty(sBatOrder) Or String.IsNullOrEmpty(sTeam)) Then
             If sTeam.Trim.ToLower = "home" Then
                 If _game IsNot Nothing Then
