@@ -1225,7 +1225,7 @@ Public Class frmMain
 
                         ' Clears this slot from whoever holds it before it is assigned, keeping
                         ' one player per slot.
-                        Dim tmp As Integer = FindExistingBatOrder("away", sBatSlot)
+                        FindExistingBatOrder("away", sBatSlot)
                         UpdateCurrentGameLineUp("away", sPlayerID, sBatSlot, sCurrentBatter, sAt, sHits, sHR, sseaHR, sseaH, sseaAB, sseaRBI, sseaAVG)
                     End If
 
@@ -1291,7 +1291,7 @@ Public Class frmMain
 
                     If Not sPlayerID.Trim = "" And Not sBatSlot.Trim = "" Then
 
-                        Dim tmp As Integer = FindExistingBatOrder("home", sBatSlot)
+                        FindExistingBatOrder("home", sBatSlot)
                         UpdateCurrentGameLineUp("home", sPlayerID, sBatSlot, sCurrentBatter, sAt, sHits, sHR, sseaHR, sseaH, sseaAB, sseaRBI, sseaAVG)
                     End If
 
