@@ -158,10 +158,10 @@ Public Class frmMain
 
         If File.Exists(sSettingPath) Then
             Try
-                Dim overview As XmlSerializer =
+                Dim xmlS As XmlSerializer =
                 New XmlSerializer(myDeserializedSettings.GetType)
                 reader = New System.IO.StreamReader(sSettingPath)
-                myDeserializedSettings = overview.Deserialize(reader)
+                myDeserializedSettings = xmlS.Deserialize(reader)
                 If myDeserializedSettings IsNot Nothing Then
                     mySettings = myDeserializedSettings
                 End If
@@ -1209,7 +1209,7 @@ Public Class frmMain
                     Dim sPlayerID As String = CType(player.SelectToken("Id"), String)
                     Dim sBatSlot As String = CType(player.SelectToken("BatterSlot"), String)
                     Dim sCurrentBatter As String = CType(player.SelectToken("CurrentBatter"), String)
-                    Dim sAt As String = CType(player.SelectToken("Game.AB"), String)
+                    Dim sAtBats As String = CType(player.SelectToken("Game.AB"), String)
                     Dim sHits As String = CType(player.SelectToken("Game.H"), String)
                     Dim sHR As String = CType(player.SelectToken("Game.HR"), String)
                     Dim sseaHR As String = CType(player.SelectToken("Season.HR"), String)
@@ -1226,7 +1226,7 @@ Public Class frmMain
                         ' Clears this slot from whoever holds it before it is assigned, keeping
                         ' one player per slot.
                         FindExistingBatOrder("away", sBatSlot)
-                        UpdateCurrentGameLineUp("away", sPlayerID, sBatSlot, sCurrentBatter, sAt, sHits, sHR, sseaHR, sseaH, sseaAB, sseaRBI, sseaAVG)
+                        UpdateCurrentGameLineUp("away", sPlayerID, sBatSlot, sCurrentBatter, sAtBats, sHits, sHR, sseaHR, sseaH, sseaAB, sseaRBI, sseaAVG)
                     End If
 
                 Next
@@ -1280,7 +1280,7 @@ Public Class frmMain
                     Dim sPlayerID As String = CType(player.SelectToken("Id"), String)
                     Dim sBatSlot As String = CType(player.SelectToken("BatterSlot"), String)
                     Dim sCurrentBatter As String = CType(player.SelectToken("CurrentBatter"), String)
-                    Dim sAt As String = CType(player.SelectToken("Game.AB"), String)
+                    Dim sAtBats As String = CType(player.SelectToken("Game.AB"), String)
                     Dim sHits As String = CType(player.SelectToken("Game.H"), String)
                     Dim sHR As String = CType(player.SelectToken("Game.HR"), String)
                     Dim sseaHR As String = CType(player.SelectToken("Season.HR"), String)
@@ -1292,7 +1292,7 @@ Public Class frmMain
                     If Not sPlayerID.Trim = "" And Not sBatSlot.Trim = "" Then
 
                         FindExistingBatOrder("home", sBatSlot)
-                        UpdateCurrentGameLineUp("home", sPlayerID, sBatSlot, sCurrentBatter, sAt, sHits, sHR, sseaHR, sseaH, sseaAB, sseaRBI, sseaAVG)
+                        UpdateCurrentGameLineUp("home", sPlayerID, sBatSlot, sCurrentBatter, sAtBats, sHits, sHR, sseaHR, sseaH, sseaAB, sseaRBI, sseaAVG)
                     End If
 
                 Next
