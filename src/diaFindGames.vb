@@ -70,9 +70,9 @@ Public Class diaFindGames
             Dim sList As New List(Of String)
             Dim nCount As Integer = 0
             For nCount = 0 To jtSeasons.Count - 1
-                Dim game_location As JObject = JObject.Parse(jtSeasons(nCount).ToString)
-                Dim Season_name As String = game_location.SelectToken("fullname")
-                Dim Season_id As String = game_location.SelectToken("id")
+                Dim jSeason As JObject = JObject.Parse(jtSeasons(nCount).ToString)
+                Dim Season_name As String = jSeason.SelectToken("fullname")
+                Dim Season_id As String = jSeason.SelectToken("id")
                 ' Seasons with a missing or blank name or ID are skipped.
                 If Trim(Season_name) <> "" And Trim(Season_id) <> "" Then
                     sList.Add(Season_name & "   ID:[" & Season_id & "]")
@@ -151,12 +151,12 @@ Public Class diaFindGames
                         Dim sList As New List(Of String)
                         Dim nCount As Integer = 0
                         For nCount = 0 To jTeamIDs.Count - 1
-                            Dim game_location As JObject = JObject.Parse(jTeamIDs(nCount).ToString)
+                            Dim jTeam As JObject = JObject.Parse(jTeamIDs(nCount).ToString)
                             ' A missing field becomes "", so a team lacking a name or ID is
                             ' skipped rather than failing.
-                            Dim team_name As String = If(game_location.SelectToken("name")?.ToString(), "")
-                            Dim team_id As String = If(game_location.SelectToken("id")?.ToString(), "")
-                            Dim team_abv As String = If(game_location.SelectToken("Abv")?.ToString(), "")
+                            Dim team_name As String = If(jTeam.SelectToken("name")?.ToString(), "")
+                            Dim team_id As String = If(jTeam.SelectToken("id")?.ToString(), "")
+                            Dim team_abv As String = If(jTeam.SelectToken("Abv")?.ToString(), "")
                             If team_name.Trim <> "" And team_id.Trim <> "" Then
                                 sList.Add(division & "  " & team_name & "   ID:[" & team_id & "]   ABV:{" & team_abv & "}")
                             End If
@@ -237,17 +237,17 @@ Public Class diaFindGames
             ' which keeps row N matched to AvailableGames(N). Sorting sList would break that
             ' match.
             For nCount = 0 To jGames.Count - 1
-                Dim game_location As JObject = JObject.Parse(jGames(nCount).ToString)
-                Dim game_vteam_name As String = game_location.SelectToken("visitor_team_name")
-                Dim game_vteam_shortname As String = game_location.SelectToken("visitor_team_shortname")
-                Dim game_vteam_id As String = game_location.SelectToken("visitor_team")
-                Dim game_hteam_name As String = game_location.SelectToken("home_team_name")
-                Dim game_hteam_shortname As String = game_location.SelectToken("home_team_shortname")
-                Dim game_hteam_abv As String = game_location.SelectToken("home_team_abv")
-                Dim game_hteam_id As String = game_location.SelectToken("home_team")
-                Dim game_date As String = game_location.SelectToken("date")
-                Dim game_time As String = game_location.SelectToken("time")
-                Dim game_id As String = game_location.SelectToken("id")
+                Dim jGame As JObject = JObject.Parse(jGames(nCount).ToString)
+                Dim game_vteam_name As String = jGame.SelectToken("visitor_team_name")
+                Dim game_vteam_shortname As String = jGame.SelectToken("visitor_team_shortname")
+                Dim game_vteam_id As String = jGame.SelectToken("visitor_team")
+                Dim game_hteam_name As String = jGame.SelectToken("home_team_name")
+                Dim game_hteam_shortname As String = jGame.SelectToken("home_team_shortname")
+                Dim game_hteam_abv As String = jGame.SelectToken("home_team_abv")
+                Dim game_hteam_id As String = jGame.SelectToken("home_team")
+                Dim game_date As String = jGame.SelectToken("date")
+                Dim game_time As String = jGame.SelectToken("time")
+                Dim game_id As String = jGame.SelectToken("id")
                 If Trim(game_vteam_name) <> "" And Trim(game_hteam_name) <> "" And Trim(game_id) <> "" And Trim(game_date) <> "" And Trim(game_time) <> "" Then
                     Dim oGame As New game
                     oGame.gameID = game_id
